@@ -31,7 +31,10 @@ Public Module JK_Funkcje_Graficzne
         For Each Element As Control In Kontener.Controls
             If TypeOf Element Is Button Then
                 AddHandler Element.MouseEnter, Sub(s, e) s.BackColor = Color.LightSkyBlue
-                AddHandler Element.MouseLeave, Sub(s, e) s.UseVisualStyleBackColor = True
+                AddHandler Element.MouseLeave, Sub(s, e)
+                                                   s.ResetBackColor()
+                                                   s.UseVisualStyleBackColor = True
+                                               End Sub
             End If
             JK_Dodaj_Handler_MouseEnter_Leave(Element)
         Next
@@ -159,6 +162,10 @@ Public Module JK_Funkcje
     ''' </summary>
     Public Sub Form_Status_Dodaj_Opis(Opis As String, ParamArray Opcje() As Object)
         If _Form_Status Is Nothing OrElse _Form_Status.IsDisposed Then _Form_Status = New Form_Status
+        If Not _Form_Status.Visible Then
+            If Application.OpenForms.Count > 0 Then _Form_Status.Location = New Point(Application.OpenForms(0).Right, Application.OpenForms(0).Top)
+            _Form_Status.Show()
+        End If
         Dim Kolor = Color.Black
         If Opis.Length > 1 AndAlso Opis(0) = "#" AndAlso "CPSN".Contains(Opis(1)) Then
             Kolor = {Color.Red, Color.DarkOrange, Color.Green, Color.Blue}("CPSN".IndexOf(Opis(1)))
@@ -169,10 +176,6 @@ Public Module JK_Funkcje
             .SelectionColor = Kolor
             .AppendText(Opis & vbNewLine)
         End With
-        If Not _Form_Status.Visible Then
-            If Application.OpenForms.Count > 0 Then _Form_Status.Location = New Point(Application.OpenForms(0).Right, Application.OpenForms(0).Top)
-            _Form_Status.Show()
-        End If
         _Form_Status.Refresh()
     End Sub
 

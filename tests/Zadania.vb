@@ -16,8 +16,8 @@ Public Class Zadania
         Return T
     End Function
 
-    ''' <summary>The entries posted with foreign numbers that start with Numer, in the order posted.</summary>
-    Private Shared Function Zapisy(Numer As String) As DataRow()
+    ''' <summary>The entries posted with foreign numbers LIKE Wzor, in the order posted.</summary>
+    Private Shared Function Zapisy(Wzor As String) As DataRow()
         Dim Ustawienia = ConfigurationManager.ConnectionStrings("Optima")
         Using Polaczenie = Common.DbProviderFactories.GetFactory(Ustawienia.ProviderName).CreateConnection, Polecenie = Polaczenie.CreateCommand
             Polaczenie.ConnectionString = Ustawienia.ConnectionString
@@ -25,7 +25,7 @@ Public Class Zadania
             Polecenie.CommandText = "SELECT * FROM CDN.BnkZapisy WHERE BZp_NumerObcy LIKE @n ORDER BY BZp_BZpID"
             Dim P = Polecenie.CreateParameter
             P.ParameterName = "n"
-            P.Value = Przebieg & Numer & "/%"
+            P.Value = Wzor
             Polecenie.Parameters.Add(P)
             Dim Wynik As New DataTable
             Wynik.Load(Polecenie.ExecuteReader)
@@ -39,7 +39,7 @@ Public Class Zadania
             _DataTable = Wyciag(Numer, Wiersze)
             JK_KB_z_XLS_1_Dodaj_ZapisKB_XLS("PKO", 1)
         End Using
-        Return Zapisy(Numer)
+        Return Zapisy(Przebieg & Numer & "/%")
     End Function
 
     Private Shared Function Status() As String
@@ -81,11 +81,65 @@ Public Class Zadania
         _DataTable = Wyciag("Z4", {"Wpłata", "2026-12-01", "100.50", Kontrahent, "Alfa"})
         F.Button_Zapisz.Enabled = True
         F.Button_Zapisz.PerformClick()
-        Dim Z = Zapisy("Z4").Single
+        Dim Z = Zapisy(Przebieg & "Z4/%").Single
         Assert.Equal({1, 2, 1, 1, 2}, {Z("BZp_BRaID"), Z("BZp_BRpID"), Z("BZp_DDfID"), Z("BZp_PodmiotTyp"), Z("BZp_PodmiotID")})
         Assert.Equal({"opis 0", "100,50", "2026-12-01"}, {Z("BZp_Opis"), Z("BZp_Kwota").ToString, CDate(Z("BZp_DataDok")).ToString("yyyy-MM-dd")})
         Assert.Matches("^KP/\d+$", Z("BZp_NumerPelny"))
         Assert.False(F.Button_Zapisz.Enabled)
+    End Sub
+
+    Private Shared ReadOnly Katalog As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "jk-xls")).FullName
+
+    ''' <summary>Clicks "Otwórz plik XLS", answers the file dialog with a copy of tests/xls/Plik in Katalog, and closes the message window; returns its text.</summary>
+    Private Shared Function Otworz(F As Form1, Plik As String) As String
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xls", Plik), IO.Path.Combine(Katalog, Plik), True)
+        Dim Komunikat As String = Nothing
+        Dim T As New Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               For Each Okno In Application.OpenForms.Cast(Of Form).ToList
+                                   If TypeOf Okno Is Form_Komunikat Then
+                                       Komunikat = Okno.Controls.OfType(Of Label).Single.Text
+                                       Okno.Close()
+                                   ElseIf Okno.Text = "Open" Then
+                                       Okno.Controls.OfType(Of ComboBox).Single(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = IO.Path.Combine(Katalog, Plik)
+                                       Okno.Controls.OfType(Of Button).Single(Function(B) B.Text = "Open").PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        T.Start()
+        F.Button_Wczytaj_XLS.PerformClick()
+        T.Dispose()
+        Return Komunikat
+    End Function
+
+    <Fact>
+    Sub Otworz_plik_XLS_wczytuje_piec_wierszy_arkusza_po_dacie()
+        Using F As New Form1
+            F.Show()
+            Assert.Null(Otworz(F, "wyciag.xlsx"))
+            Assert.Equal({"W3", "W2", "W4", "W1", "W5"}, From W As DataRow In _DataTable.Rows Select W("Numer"))
+            Assert.True(F.Button_Zapisz.Enabled)
+            Assert.False(IO.File.Exists(IO.Path.Combine(Katalog, "schema.ini")))
+        End Using
+    End Sub
+
+    <Theory, InlineData("bez_arkusza.xlsx"), InlineData("naglowek.xlsx")>
+    Sub Plik_bez_Arkusz1_lub_bez_wierszy_daje_blad(Plik As String)
+        Using F As New Form1
+            F.Show()
+            Assert.NotNull(Otworz(F, Plik))
+            Assert.False(F.Button_Zapisz.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub Wczytany_plik_importuje_sie_z_okna()
+        Dim F = JK_Import_KB_z_XLS_emSzmal.My.MyProject.Forms.Form1
+        F.Show()
+        Dim Przed = Zapisy("W_").Length
+        Assert.Null(Otworz(F, "wyciag.xlsx"))
+        F.Button_Zapisz.PerformClick()
+        Assert.Equal({"W2", "W4", "W1", "W5"}, Zapisy("W_").Skip(Przed).Select(Function(W) W("BZp_NumerObcy")))
     End Sub
 
     <Fact>
