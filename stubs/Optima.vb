@@ -26,7 +26,7 @@ Namespace CDNBase
 
         Public Function CreateObject(Nazwa As String) As Object
             Select Case Nazwa.ToUpper
-                Case "CDN.ZAPISYKB" : Return New Kolekcja(GetType(OP_KASBOLib.ZapisKB), "CDN.BnkZapisy", "", Nowe)
+                Case "CDN.ZAPISYKB" : Return New Kolekcja(GetType(Obiekt), "CDN.BnkZapisy", "", Nowe)
                 Case "CDN.RACHUNKI" : Return New Kolekcja(GetType(OP_KASBOLib.Rachunek), "CDN.BnkRachunki")
                 Case "CDN.RAPORTYKB" : Return New Kolekcja(GetType(Obiekt), "CDN.BnkRaporty")
                 Case "CDN.DEFINICJEDOKUMENTOW" : Return New Kolekcja(GetType(Obiekt), "CDN.DefDokumenty")
