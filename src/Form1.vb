@@ -59,8 +59,9 @@ Public Class Form1
     Private Sub Button_Zapisz_Click(sender As Object, e As EventArgs) Handles Button_Zapisz.Click
         If JK_CDN_LogowanieAutomatyczne("KB", Nothing) = False Then Exit Sub
         ' This takes the acronym between the leading "[" and the first "]" of the display text
-        ' built in Form1_Load. For example, "[BANK1] Rachunek" gives "BANK1".
-        Dim X As String = Mid(ComboBox_Rejestr.Text, 2, InStr(ComboBox_Rejestr.Text, "]") - 2)
+        ' built in Form1_Load. For example, "[BANK1] Rachunek" gives "BANK1". With no register
+        ' chosen the acronym is empty, and each row fails on its account in the status window.
+        Dim X As String = Mid(ComboBox_Rejestr.Text, 2, Math.Max(InStr(ComboBox_Rejestr.Text, "]") - 2, 0))
         JK_KB_z_XLS_1_Dodaj_ZapisKB_XLS(X, CInt(ComboBox_Raport.SelectedValue))
         ' Import can run again only after another successful XLS load.
         Button_Zapisz.Enabled = False
@@ -89,10 +90,13 @@ Public Class Form1
         ' either pattern means no file was chosen and nothing is read.
         If dlg.FileName = "*.xls" = False And dlg.FileName = "*.xlsx" = False Then
             module_jk_progres.JK_Progres_Pokaz_Center_Form(Me, JK_Progres)
+            Dim Schemat_Uzytkownika As Byte() = Nothing
             Try
                 ' schema.ini is written into the folder of the chosen file, with a section named
-                ' after that file that declares columns F0 to F50 as text. It is deleted once the
-                ' sheet has been read.
+                ' after that file that declares columns F0 to F50 as text. Once the sheet has been
+                ' read, or has failed to read, it is deleted, or the user's own schema.ini that
+                ' was there before is put back.
+                If IO.File.Exists(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini") Then Schemat_Uzytkownika = IO.File.ReadAllBytes(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini")
                 Using File As IO.Stream = New FileStream(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini", FileMode.Create, FileAccess.Write)
                     Using Plik As StreamWriter = New StreamWriter(File)
                         Plik.WriteLine("[" & dlg.SafeFileName & "]")
@@ -114,23 +118,17 @@ Public Class Form1
                 ' column names, including "Data księgowania". The demo version reads only the
                 ' first 5 rows.
                 Dim SQLstat As String = "SELECT " & IIf(_Czy_Wersja_Demo = True, " TOP  5 ", "") & " * FROM [Arkusz1$]"
-                Dim Conn As New OleDb.OleDbConnection(ConStr)
-                Conn.Open()
+                Using Conn As New OleDb.OleDbConnection(ConStr)
+                    Conn.Open()
 
-                Dim Comm As New OleDb.OleDbCommand(SQLstat, Conn)
-                Dim QA As New OleDb.OleDbDataAdapter(Comm)
-                QA.Fill(_DataTable)
-                QA.Dispose()
-                Comm.Dispose()
-                Conn.Close()
-                Conn.Dispose()
-                ' A failed delete of schema.ini is caught here, so the import still goes on.
-                Try
-                    Dim pth As String = dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini"
-                    IO.File.Delete(pth)
-                Catch ex As Exception
-                    oo()
-                End Try
+                    Dim Comm As New OleDb.OleDbCommand(SQLstat, Conn)
+                    Dim QA As New OleDb.OleDbDataAdapter(Comm)
+                    QA.Fill(_DataTable)
+                    QA.Dispose()
+                    Comm.Dispose()
+                    Conn.Close()
+                    Conn.Dispose()
+                End Using
 
                 ' Rows are sorted ascending by booking date. CopyToDataTable throws on an empty
                 ' result, so an empty sheet reaches the error message and import stays disabled.
@@ -139,6 +137,14 @@ Public Class Form1
             Catch ex As Exception
                 module_jk_progres.JK_Progres_Ukryj(JK_Progres)
                 JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Blad, "Błąd", ex.Message, "", JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
+            Finally
+                ' A failed delete of schema.ini is caught here, so the import still goes on.
+                Try
+                    Dim pth As String = dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini"
+                    If Schemat_Uzytkownika Is Nothing Then IO.File.Delete(pth) Else IO.File.WriteAllBytes(pth, Schemat_Uzytkownika)
+                Catch ex As Exception
+                    oo()
+                End Try
             End Try
             module_jk_progres.JK_Progres_Ukryj(JK_Progres)
         End If

@@ -102,12 +102,13 @@ Module JK_Santander_KB
                                 End If
                                 _ZapisKB.Opis = row.Item("Opis transakcji") & ""
                                 Try
-                                    ' A date that fails to parse is only logged. Save is still
-                                    ' attempted with the date left unset.
+                                    ' A date that fails to parse is logged and the row is not
+                                    ' saved: the error goes on to the Catch below.
                                     _ZapisKB.DataDok = JK_Bibliotekax_4.JK_Data_Parse(row.Item("Data księgowania"), "")
                                 Catch ex As Exception
                                     JK_Bibliotekax_4.oo()
                                     JK_Bibliotekax_4.Form_Status_Dodaj_Opis("#C" & "Błąd (DataDok) : " & ex.Message, False, "", False, False)
+                                    Throw
                                 End Try
 
                                 Try
@@ -115,11 +116,12 @@ Module JK_Santander_KB
                                     ' The dot becomes a comma before CDec, so the conversion
                                     ' depends on a comma-decimal culture. The amount is stored
                                     ' unsigned because Kierunek carries the sign. For example,
-                                    ' "-12.50" is stored as 12.50. If parsing fails, Kwota stays
-                                    ' unset and Save still runs.
+                                    ' "-12.50" is stored as 12.50. If parsing fails, the error
+                                    ' goes on to the Catch below and the row is not saved.
                                     _ZapisKB.Kwota = Math.Abs(CDec(row.Item("Kwota w walucie").ToString.Replace(".", ",")))
                                 Catch ex As Exception
                                     JK_Bibliotekax_4.oo()
+                                    Throw
                                 End Try
                                 _ZapisKB.Kierunek = IIf(row.Item("T").ToString.Trim.ToUpper = "WPŁATA", 1, -1)
                                 Module_LogowanieAutomatyczne.JK_OPT_Sesja.Save()

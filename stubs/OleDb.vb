@@ -3,6 +3,7 @@
 ' [Sheet$] that Form1 runs, with the first row as the column names (HDR=YES).
 Namespace OleDb
     Public Class OleDbConnection
+        Implements IDisposable
         Friend ReadOnly Plik As String
         Friend Czytnik As ExcelDataReader.IExcelDataReader
 
@@ -19,7 +20,7 @@ Namespace OleDb
             Czytnik = Nothing
         End Sub
 
-        Public Sub Dispose()
+        Public Sub Dispose() Implements IDisposable.Dispose
             Close()
         End Sub
     End Class

@@ -128,7 +128,8 @@ Namespace OP_KASBOLib
     Public Class ZapisKB
         Public ReadOnly Numerator As New NumeratorClass
         Public Rachunek As Rachunek
-        Public RaportKB, DefinicjaDokumentu, Podmiot, DataDok, Kwota As Object
+        Public RaportKB, DefinicjaDokumentu, Podmiot, DataDok As Object
+        Public Kwota As Decimal
         Public NumerObcy, Nazwa1, Nazwa2, Nazwa3, Opis As String
         Public PodTypZrodla, Kierunek As Integer
     End Class

@@ -175,7 +175,7 @@ Public Class Zadania
 
     <Fact>
     Sub Bledny_wiersz_jest_zapisany_w_statusie_a_import_idzie_dalej()
-        Dim Z = Importuj("R5", {"Wpłata", "zła data", "1", Kontrahent, "Alfa"}, {"Wpłata", "2026-12-01", "2", Kontrahent, "Alfa"})
+        Dim Z = Importuj("R5", {"Wpłata", "zła data", "1", Kontrahent, "Alfa"}, {"Wpłata", "2026-12-01", "2", Kontrahent, "Alfa"}, {"Wpłata", "2026-12-01", "1.250.00", Kontrahent, "Alfa"})
         Assert.Equal({"opis 1"}, Z.Select(Function(W) W("BZp_Opis")))
         Assert.Contains("Błąd (exRaportyKB)", Status)
     End Sub
