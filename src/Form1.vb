@@ -90,13 +90,14 @@ Public Class Form1
         ' either pattern means no file was chosen and nothing is read.
         If dlg.FileName = "*.xls" = False And dlg.FileName = "*.xlsx" = False Then
             module_jk_progres.JK_Progres_Pokaz_Center_Form(Me, JK_Progres)
+            Dim pth As String = dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini"
             Dim Schemat_Uzytkownika As Byte() = Nothing
             Try
                 ' schema.ini is written into the folder of the chosen file, with a section named
                 ' after that file that declares columns F0 to F50 as text. Once the sheet has been
                 ' read, or has failed to read, it is deleted, or the user's own schema.ini that
                 ' was there before is put back.
-                If IO.File.Exists(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini") Then Schemat_Uzytkownika = IO.File.ReadAllBytes(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini")
+                If IO.File.Exists(pth) Then Schemat_Uzytkownika = IO.File.ReadAllBytes(pth)
                 Using File As IO.Stream = New FileStream(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini", FileMode.Create, FileAccess.Write)
                     Using Plik As StreamWriter = New StreamWriter(File)
                         Plik.WriteLine("[" & dlg.SafeFileName & "]")
@@ -140,7 +141,6 @@ Public Class Form1
             Finally
                 ' A failed delete of schema.ini is caught here, so the import still goes on.
                 Try
-                    Dim pth As String = dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini"
                     If Schemat_Uzytkownika Is Nothing Then IO.File.Delete(pth) Else IO.File.WriteAllBytes(pth, Schemat_Uzytkownika)
                 Catch ex As Exception
                     oo()
