@@ -15,6 +15,9 @@ fi
 if ! locale -a | grep -qi '^pl_PL.utf-\?8$'; then
   sed -i 's/^# *pl_PL.UTF-8/pl_PL.UTF-8/' /etc/locale.gen && locale-gen >/dev/null
 fi
+# A server that was just killed can hold its socket's lock for a moment: try the start again,
+# and at last once more with its error shown.
+for i in $(seq 30); do service postgresql start >/dev/null 2>&1 && break; sleep 1; done
 service postgresql start >/dev/null
 until pg_isready -q -h localhost; do sleep 1; done
 psql_() { su postgres -c "psql -q -v ON_ERROR_STOP=1 $*"; }
