@@ -98,7 +98,7 @@ Public Class Form1
                 ' read, or has failed to read, it is deleted, or the user's own schema.ini that
                 ' was there before is put back.
                 If IO.File.Exists(pth) Then Schemat_Uzytkownika = IO.File.ReadAllBytes(pth)
-                Using File As IO.Stream = New FileStream(dlg.FileName.Replace(dlg.SafeFileName, "") & "schema.ini", FileMode.Create, FileAccess.Write)
+                Using File As IO.Stream = New FileStream(pth, FileMode.Create, FileAccess.Write)
                     Using Plik As StreamWriter = New StreamWriter(File)
                         Plik.WriteLine("[" & dlg.SafeFileName & "]")
                         Plik.WriteLine("Format=CSVDelimited")
