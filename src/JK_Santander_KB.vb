@@ -54,7 +54,7 @@ Module JK_Santander_KB
                                 _ZapisKB.NumerObcy = row.Item("Numer") & ""
                                 ' Spaces and hyphens are removed before the number is compared
                                 ' with SPL_RachunekNr0.
-                                _Numer_Rachunku = (row.Item("Rachunek") & "").ToString.Trim.Replace(" ", "").Replace("-", "")
+                                _Numer_Rachunku = (row.Item("Rachunek") & "").Trim.Replace(" ", "").Replace("-", "")
                                 If _Numer_Rachunku.Trim <> "" Then
                                     _DataTable_ = JK_Bibliotekax_4.Tabela_Select("SPL_PodmiotTyp, SPL_PodmiotID, SPL_RachunekNr, SPL_RachunekNr0", "CDN.SchematPlatnosci", "(SPL_RachunekNr0 = N'" & _Numer_Rachunku.Replace("'", "''") & "')", "", False, 0)
                                     Try
@@ -112,7 +112,6 @@ Module JK_Santander_KB
                                 End Try
 
                                 Try
-                                    Dim oo = row.Item("Kwota w walucie").ToString.Replace(".", ",")
                                     ' The dot becomes a comma before CDec, so the conversion
                                     ' depends on a comma-decimal culture. The amount is stored
                                     ' unsigned because Kierunek carries the sign. For example,
@@ -134,7 +133,6 @@ Module JK_Santander_KB
                                 JK_Bibliotekax_4.Form_Status_Dodaj_Opis("#C" & "Błąd (exRaportyKB): " & exRaportyKB.Message, False, "", False, False)
                             End Try
                         Catch exRachunki As Exception
-                            Dim i = 0
                             JK_Bibliotekax_4.Form_Status_Dodaj_Opis("#C" & "Błąd (exRachunki): " & exRachunki.Message, False, "", False, False)
                         End Try
                     Catch ex As Exception
