@@ -27,11 +27,11 @@ Module JK_Santander_KB
                     Dim _RachunekKB As OP_KASBOLib.Rachunek
                     Dim _ZapisKB As OP_KASBOLib.ZapisKB
                     Dim _Numerator As OP_KASBOLib.NumeratorClass
-                    Dim _Viss_DataTable As DataTable
+                    Dim _PracEtaty_DataTable As DataTable
                     Dim _Pracownik As CDNPrac.PracownikClass = Nothing
                     Dim _PracownicyList As CDNPrac.Pracownicy = Nothing
                     Dim _PracownikEtat As CDNPrac.HistoriaClass = Nothing
-                    Dim _DataTable_ As DataTable
+                    Dim _SchematPlatnosci_DataTable As DataTable
                     Dim _DefinicjaDokumentu As Object
                     Dim _Numer_Rachunku As String
                     Try
@@ -56,23 +56,23 @@ Module JK_Santander_KB
                                 ' with SPL_RachunekNr0.
                                 _Numer_Rachunku = (row.Item("Rachunek") & "").Trim.Replace(" ", "").Replace("-", "")
                                 If _Numer_Rachunku.Trim <> "" Then
-                                    _DataTable_ = JK_Bibliotekax_4.Tabela_Select("SPL_PodmiotTyp, SPL_PodmiotID, SPL_RachunekNr, SPL_RachunekNr0", "CDN.SchematPlatnosci", "(SPL_RachunekNr0 = N'" & _Numer_Rachunku.Replace("'", "''") & "')", "", False, 0)
+                                    _SchematPlatnosci_DataTable = JK_Bibliotekax_4.Tabela_Select("SPL_PodmiotTyp, SPL_PodmiotID, SPL_RachunekNr, SPL_RachunekNr0", "CDN.SchematPlatnosci", "(SPL_RachunekNr0 = N'" & _Numer_Rachunku.Replace("'", "''") & "')", "", False, 0)
                                     Try
                                         ' If no payment-schema row matches, Rows(0) throws. The
                                         ' Catch below then falls back to !NIEOKREŚLONY!. Type 2
                                         ' and any other type leave the subject unset.
-                                        Select Case CInt(_DataTable_.Rows(0).Item("SPL_PodmiotTyp"))
+                                        Select Case CInt(_SchematPlatnosci_DataTable.Rows(0).Item("SPL_PodmiotTyp"))
                                             Case 1 'Kontrahent
-                                                JK_Bibliotekax_4.Form_Status_Dodaj_Opis("Szukam kontrahenta o Knt_KntID = " & _DataTable_.Rows(0).Item("SPL_PodmiotID") & " i SPL_RachunekNr0 = " & _Numer_Rachunku, False, "", False, False)
+                                                JK_Bibliotekax_4.Form_Status_Dodaj_Opis("Szukam kontrahenta o Knt_KntID = " & _SchematPlatnosci_DataTable.Rows(0).Item("SPL_PodmiotID") & " i SPL_RachunekNr0 = " & _Numer_Rachunku, False, "", False, False)
                                                 _ZapisKB.PodTypZrodla = 1
-                                                _ZapisKB.Podmiot = Module_LogowanieAutomatyczne.JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").item(" Knt_KntID = " & _DataTable_.Rows(0).Item("SPL_PodmiotID") & " ")
+                                                _ZapisKB.Podmiot = Module_LogowanieAutomatyczne.JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").item(" Knt_KntID = " & _SchematPlatnosci_DataTable.Rows(0).Item("SPL_PodmiotID") & " ")
                                             Case 2 'Inny podmiot
                                             Case 3 'Pracownik
-                                                JK_Bibliotekax_4.Form_Status_Dodaj_Opis("Szukam pracownika o PRE_PreID = " & _DataTable_.Rows(0).Item("SPL_PodmiotID") & " i SPL_RachunekNr0 = " & _Numer_Rachunku, False, "", False, False)
-                                                _Viss_DataTable = JK_Bibliotekax_4.Tabela_Select("PRE_Kod, PRE_PraId", "CDN.PracEtaty", " PRE_PreID = " & _DataTable_.Rows(0).Item("SPL_PodmiotID"), "", False, 0)
+                                                JK_Bibliotekax_4.Form_Status_Dodaj_Opis("Szukam pracownika o PRE_PreID = " & _SchematPlatnosci_DataTable.Rows(0).Item("SPL_PodmiotID") & " i SPL_RachunekNr0 = " & _Numer_Rachunku, False, "", False, False)
+                                                _PracEtaty_DataTable = JK_Bibliotekax_4.Tabela_Select("PRE_Kod, PRE_PraId", "CDN.PracEtaty", " PRE_PreID = " & _SchematPlatnosci_DataTable.Rows(0).Item("SPL_PodmiotID"), "", False, 0)
 
                                                 _PracownicyList = Module_LogowanieAutomatyczne.JK_OPT_Sesja.CreateObject("CDN.Pracownicy")
-                                                _Pracownik = _PracownicyList.Item(" Pra_PraID = " & _Viss_DataTable.Rows(0).Item("PRE_PraId"))
+                                                _Pracownik = _PracownicyList.Item(" Pra_PraID = " & _PracEtaty_DataTable.Rows(0).Item("PRE_PraId"))
                                                 ' The history entry chosen by its end date becomes
                                                 ' the subject, not the PracownikClass itself.
                                                 _PracownikEtat = _Pracownik.Historia.Item("Pre_dataDo = '2999-12-31'")
