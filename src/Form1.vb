@@ -6,7 +6,7 @@ Imports System.IO
 
 Public Class Form1
     Public JK_Progres As New JK_Bibliotekax_4.JK_Progress
-    Public ___Co As String = "" 'czy import XLS
+    Public _Rodzaj_Importu As String = "" 'czy import XLS
     Public _load As Boolean = True
     Public Sub New()
 
@@ -33,10 +33,10 @@ Public Class Form1
 
         TSL_Status.Visible = True
         TSL_Status.Text = ""
-        Dim DT_Temp As DataTable = Tabela_Select("BRa_BRaID, '[' + BRa_Akronim + '] ' + BRa_Nazwa AS BRa_Akronim", "CDN.BnkRachunki", "(BRa_Nieaktywny = 0)", "'[' + BRa_Akronim + '] ' + BRa_Nazwa", False, 0)
+        Dim DT_Rachunki As DataTable = Tabela_Select("BRa_BRaID, '[' + BRa_Akronim + '] ' + BRa_Nazwa AS BRa_Akronim", "CDN.BnkRachunki", "(BRa_Nieaktywny = 0)", "'[' + BRa_Akronim + '] ' + BRa_Nazwa", False, 0)
         ComboBox_Rejestr.DisplayMember = "BRa_Akronim"
         ComboBox_Rejestr.ValueMember = "BRa_BRaID"
-        ComboBox_Rejestr.DataSource = DT_Temp
+        ComboBox_Rejestr.DataSource = DT_Rachunki
 
         ' Reports are loaded only when an account is selected. With no active accounts, the report
         ' list stays unbound.
@@ -53,7 +53,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button_Wczytaj_Click(sender As Object, e As EventArgs) Handles Button_Wczytaj_XLS.Click
-        ___Co = "XLS"
+        _Rodzaj_Importu = "XLS"
         Wczytaj_XLS()
     End Sub
     Private Sub Button_Zapisz_Click(sender As Object, e As EventArgs) Handles Button_Zapisz.Click
@@ -61,8 +61,8 @@ Public Class Form1
         ' This takes the acronym between the leading "[" and the first "]" of the display text
         ' built in Form1_Load. For example, "[BANK1] Rachunek" gives "BANK1". With no register
         ' chosen the acronym is empty, and each row fails on its account in the status window.
-        Dim X As String = Mid(ComboBox_Rejestr.Text, 2, Math.Max(InStr(ComboBox_Rejestr.Text, "]") - 2, 0))
-        JK_KB_z_XLS_1_Dodaj_ZapisKB_XLS(X, CInt(ComboBox_Raport.SelectedValue))
+        Dim Akronim As String = Mid(ComboBox_Rejestr.Text, 2, Math.Max(InStr(ComboBox_Rejestr.Text, "]") - 2, 0))
+        JK_KB_z_XLS_1_Dodaj_ZapisKB_XLS(Akronim, CInt(ComboBox_Raport.SelectedValue))
         ' Import can run again only after another successful XLS load.
         Button_Zapisz.Enabled = False
     End Sub
