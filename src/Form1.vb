@@ -127,8 +127,6 @@ Public Class Form1
                     QA.Fill(_DataTable)
                     QA.Dispose()
                     Comm.Dispose()
-                    Conn.Close()
-                    Conn.Dispose()
                 End Using
 
                 ' Rows are sorted ascending by booking date. CopyToDataTable throws on an empty
